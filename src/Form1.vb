@@ -493,6 +493,37 @@ Public Class Form1
         End If
     End Sub
 
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+
+        Dim Conection As String = "Data Source=" + TextBoxServerSql.Text + ";Initial Catalog=" + TextBoxBaseDados.Text + ";Integrated Security=true; user=" + TextBoxUserSql.Text + "; password=" + TextBoxPassSql.Text + ""
+        Dim sqlcmdL As SqlClient.SqlCommand
+        Dim sqlconnL As SqlClient.SqlConnection
+        Dim eL As System.Exception
+
+        If ComboBoxConformidades.Text = "" Then
+            MsgBox("Nao Seleccionou a Inconformidade. Seleccione e repita a operação p.f.")
+        Else
+            '-elimina as linhas desta inconformidade no movimento.
+            Try
+                sqlconnL = New SqlClient.SqlConnection(Conection)
+                sqlcmdL = New SqlClient.SqlCommand()
+                sqlcmdL.CommandText = "delete from Tbl_MovimentosLin where IntIdCab = @IntIdCab and StrCodConformidade = @StrCodConformidade"
+                sqlcmdL.Parameters.AddWithValue("@IntIdCab", TextBoxIdMovimento.Text)
+                sqlcmdL.Parameters.AddWithValue("@StrCodConformidade", LabelIdConformidade.Text)
+                sqlcmdL.Connection = sqlconnL
+                sqlconnL.Open()
+                sqlcmdL.ExecuteNonQuery()
+                sqlconnL.Close()
+            Catch eL
+                MsgBox("Erro: " & eL.Message & vbLf & "Fonte:" & eL.Source & vbLf & "Detalhe:" & eL.StackTrace)
+                Exit Sub
+            End Try
+
+            LimpaConformidade()
+            CarregaGrelhaConformidades()
+        End If
+    End Sub
+
     Private Sub ComboBoxConformidades_DropDown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBoxConformidades.DropDown
         Dim Conection As String = "Data Source=" + TextBoxServerSql.Text + ";Initial Catalog=" + TextBoxBaseDados.Text + ";Integrated Security=true; user=" + TextBoxUserSql.Text + "; password=" + TextBoxPassSql.Text + ""
         Dim N_Select As SqlClient.SqlCommand
