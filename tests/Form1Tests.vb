@@ -6,8 +6,8 @@ Public Class Form1Tests
     <Fact>
     Public Sub StartOpensFormWithEmptyMovement()
         Dim aplicacao = Activator.CreateInstance(GetType(BeQual.Form1).Assembly.GetType("BeQual.My.MyApplication"), True)
-        aplicacao.GetType().GetMethod("OnCreateMainForm", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(aplicacao, Nothing)
-        Dim form = CType(aplicacao.GetType().GetProperty("MainForm", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(aplicacao), Form)
+        aplicacao.GetType().GetMethod("OnCreateMainForm", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(aplicacao, Nothing)
+        Dim form = CType(aplicacao.GetType().GetProperty("MainForm", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(aplicacao), Form)
         form.Show()
         Assert.Equal("Registo Conformidades", form.Text)
         Assert.Equal("0", Controlo(Of TextBox)(form, "TextBoxIdMovimento").Text)

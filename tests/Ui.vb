@@ -1,6 +1,3 @@
-Imports System.Reflection
-Imports Microsoft.Data.Sqlite
-
 ' Drives Form1 as a user does: through its controls, the events its handlers are joined to, and its dialogs.
 Module Ui
 
@@ -48,7 +45,7 @@ Module Ui
                 If dialogo Is Nothing Then Return
                 respondidos.Add(dialogo)
                 Dim texto = dialogo.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                mensagens.Add(If(texto Is Nothing, dialogo.Controls.OfType(Of Label)().First().Text, CStr(texto?.GetValue(dialogo))))
+                mensagens.Add(If(texto Is Nothing, dialogo.Controls.OfType(Of Label)().First().Text, CStr(texto.GetValue(dialogo))))
                 Dim caixa = dialogo.Controls.OfType(Of TextBox)().FirstOrDefault()
                 If caixa IsNot Nothing Then caixa.Text = respostas(mensagens.Count - 1)
                 CType(dialogo.AcceptButton, Button).PerformClick()
