@@ -165,7 +165,7 @@ Public Class SqlServerStub
         Return Execute(conn, CStr(values(0)), parameters, True)
     End Function
 
-    ' Reads one parameter's type and value, for the types that SqlClient sends for strings, integers, booleans and dates.
+    ' Reads one parameter's type and value, for the types that SqlClient sends for String, Integer, Boolean and DateTime.
     Private Shared Function ReadValue(message As Byte(), ByRef pos As Integer) As Object
         Dim type = message(pos)
         Select Case type
@@ -198,14 +198,8 @@ Public Class SqlServerStub
                 Select Case If(length = 0, 0, type)
                     Case 0 : Return Nothing
                     Case &H68 : Return message(start) <> 0
-                    Case &H6F
-                        If length = 4 Then Return New DateTime(1900, 1, 1).AddDays(BitConverter.ToUInt16(message, start)).AddMinutes(BitConverter.ToUInt16(message, start + 2))
-                        Return New DateTime(1900, 1, 1).AddDays(BitConverter.ToInt32(message, start)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(message, start + 4) / 0.3))
-                    Case Else
-                        If length = 8 Then Return BitConverter.ToInt64(message, start)
-                        If length = 4 Then Return BitConverter.ToInt32(message, start)
-                        If length = 2 Then Return BitConverter.ToInt16(message, start)
-                        Return message(start)
+                    Case &H6F : Return New DateTime(1900, 1, 1).AddDays(BitConverter.ToInt32(message, start)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(message, start + 4) / 0.3))
+                    Case Else : Return BitConverter.ToInt32(message, start)
                 End Select
         End Select
         Throw New NotSupportedException("parameter type " & type)
