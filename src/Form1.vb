@@ -79,8 +79,7 @@ Public Class Form1
         Dim Obs As String = String.Empty
         Dim Usr As String = String.Empty
 
-        ' Failures in this method show no message, and rows added before the failure stay in the
-        ' grid.
+        ' A failure shows its message, and rows added before the failure stay in the grid.
         Try
 
             NServer_Connection = New SqlClient.SqlConnection(Conection)
@@ -132,7 +131,9 @@ Public Class Form1
             NServer_Connection.Close()
 
         Catch e
-
+            MsgBox("Erro: " & e.Message & vbLf & "Fonte:" & e.Source & vbLf & "Detalhe:" & e.StackTrace)
+        Finally
+            If NServer_Connection IsNot Nothing Then NServer_Connection.Close()
         End Try
 
     End Sub
@@ -154,7 +155,8 @@ Public Class Form1
             NData_Reader = N_Select.ExecuteReader()
 
             ' When no header has this id, Read returns False and the first field read throws. The
-            ' message box shows and the fields stay cleared.
+            ' message box shows, the fields stay cleared and the id goes back to 0, so a save starts a
+            ' new header instead of adding lines to one that does not exist.
             NData_Reader.Read()
             DateTimePicker1.Text = NData_Reader("DtmData")
             DateTimePicker1.Value = NData_Reader("DtmData")
@@ -170,6 +172,9 @@ Public Class Form1
             NServer_Connection.Close()
         Catch e
             MsgBox("Erro: " & e.Message & vbLf & "Fonte:" & e.Source & vbLf & "Detalhe:" & e.StackTrace)
+            TextBoxIdMovimento.Text = 0
+        Finally
+            If NServer_Connection IsNot Nothing Then NServer_Connection.Close()
         End Try
     End Sub
     Private Sub CarregaIdConformidade(ByVal Inconformidade As String)
@@ -197,6 +202,8 @@ Public Class Form1
             NServer_Connection.Close()
         Catch e
             MsgBox("Erro: " & e.Message & vbLf & "Fonte:" & e.Source & vbLf & "Detalhe:" & e.StackTrace)
+        Finally
+            If NServer_Connection IsNot Nothing Then NServer_Connection.Close()
         End Try
     End Sub
 
@@ -226,6 +233,8 @@ Public Class Form1
             NServer_Connection.Close()
         Catch e
             MsgBox("Erro: " & e.Message & vbLf & "Fonte:" & e.Source & vbLf & "Detalhe:" & e.StackTrace)
+        Finally
+            If NServer_Connection IsNot Nothing Then NServer_Connection.Close()
         End Try
     End Sub
 
@@ -265,6 +274,8 @@ Public Class Form1
             NServer_Connection.Close()
         Catch e1
             MsgBox("Erro: " & e1.Message & vbLf & "Fonte:" & e1.Source & vbLf & "Detalhe:" & e1.StackTrace)
+        Finally
+            If NServer_Connection IsNot Nothing Then NServer_Connection.Close()
         End Try
 
     End Sub
@@ -297,14 +308,15 @@ Public Class Form1
             NServer_Connection.Close()
         Catch e1
             MsgBox("Erro: " & e1.Message & vbLf & "Fonte:" & e1.Source & vbLf & "Detalhe:" & e1.StackTrace)
+        Finally
+            If NServer_Connection IsNot Nothing Then NServer_Connection.Close()
         End Try
     End Sub
 
     Private Sub ComboBoxFornecedores_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ComboBoxFornecedores.KeyDown
         If e.KeyCode = Keys.Enter Then
-            ' Enter looks up the typed supplier number, so the text must be a whole number for
-            ' CInt.
-            CarregaFornecedor(CInt(ComboBoxFornecedores.Text))
+            ' Enter looks up the typed supplier number. Text that is not a number looks up nothing.
+            If IsNumeric(ComboBoxFornecedores.Text) Then CarregaFornecedor(CInt(ComboBoxFornecedores.Text))
         End If
     End Sub
 
@@ -350,6 +362,8 @@ Public Class Form1
             NServer_Connection.Close()
         Catch e1
             MsgBox("Erro: " & e1.Message & vbLf & "Fonte:" & e1.Source & vbLf & "Detalhe:" & e1.StackTrace)
+        Finally
+            If NServer_Connection IsNot Nothing Then NServer_Connection.Close()
         End Try
     End Sub
 
@@ -384,6 +398,8 @@ Public Class Form1
             NServer_Connection.Close()
         Catch e
             MsgBox("Erro: " & e.Message & vbLf & "Fonte:" & e.Source & vbLf & "Detalhe:" & e.StackTrace)
+        Finally
+            If NServer_Connection IsNot Nothing Then NServer_Connection.Close()
         End Try
     End Sub
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
@@ -404,9 +420,9 @@ Public Class Form1
             If ComboBoxDocumentos.Text = "" Then
                 MsgBox("Nao Seleccionou o Documento. Seleccione e repita a operação p.f.")
             Else
-                ' The number must be numeric text, because the string is converted to a number for
-                ' this comparison. "0" and "00" both count as missing.
-                If TextBoxNumDocumento.Text = 0 Then
+                ' Empty text counts as missing, and so does numeric text equal to 0, such as "0" and
+                ' "00". Other text, letters included, is a document number.
+                If TextBoxNumDocumento.Text = "" OrElse IsNumeric(TextBoxNumDocumento.Text) AndAlso TextBoxNumDocumento.Text = 0 Then
                     MsgBox("Nao Seleccionou o Numero do Documento. Seleccione e repita a operação p.f.")
                 Else
                     If ComboBoxConformidades.Text = "" Then
@@ -437,19 +453,20 @@ Public Class Form1
                                     sqlcmd.Connection = sqlconn
                                     sqlconn.Open()
                                     sqlcmd.ExecuteNonQuery()
+                                    ' The new header's id is the identity this connection has just
+                                    ' inserted, whatever other users insert meanwhile.
+                                    Identidade = New SqlClient.SqlCommand("select @@IDENTITY", sqlconn).ExecuteScalar()
                                     sqlconn.Close()
                                 Catch eCab
                                     MsgBox("Erro: " & eCab.Message & vbLf & "Fonte:" & eCab.Source & vbLf & "Detalhe:" & eCab.StackTrace)
                                     ' Leaving here skips the line insert, so no line is written
                                     ' without a header.
                                     Exit Sub
+                                Finally
+                                    If sqlconn IsNot Nothing Then sqlconn.Close()
                                 End Try
 
 
-                                ' The new header's id is taken as the highest IntId in
-                                ' Tbl_MovimentosCab, so this lookup has to follow the insert
-                                ' directly.
-                                ConsultaUltimoId(Identidade)
                                 ' From here on TextBoxIdMovimento is no longer 0, so further saves
                                 ' add lines to this same header instead of creating another.
                                 TextBoxIdMovimento.Text = Identidade
@@ -480,6 +497,8 @@ Public Class Form1
                             Catch eL
                                 MsgBox("Erro: " & eL.Message & vbLf & "Fonte:" & eL.Source & vbLf & "Detalhe:" & eL.StackTrace)
                                 Exit Sub
+                            Finally
+                                If sqlconnL IsNot Nothing Then sqlconnL.Close()
                             End Try
 
                             ' Only the nonconformity fields are cleared. The header and its id
@@ -517,6 +536,8 @@ Public Class Form1
             Catch eL
                 MsgBox("Erro: " & eL.Message & vbLf & "Fonte:" & eL.Source & vbLf & "Detalhe:" & eL.StackTrace)
                 Exit Sub
+            Finally
+                If sqlconnL IsNot Nothing Then sqlconnL.Close()
             End Try
 
             LimpaConformidade()
@@ -552,6 +573,8 @@ Public Class Form1
             NServer_Connection.Close()
         Catch e1
             MsgBox("Erro: " & e1.Message & vbLf & "Fonte:" & e1.Source & vbLf & "Detalhe:" & e1.StackTrace)
+        Finally
+            If NServer_Connection IsNot Nothing Then NServer_Connection.Close()
         End Try
     End Sub
 
@@ -564,8 +587,13 @@ Public Class Form1
         LimpaGrelhaConformidades()
         LimpaMovimento()
         ' The id goes into TextBoxIdMovimento before loading, because CarregaGrelhaConformidades
-        ' and later saves read it from there. The entry must be a whole number for CInt below.
+        ' and later saves read it from there. Cancel, or an entry that is not a number, loads nothing
+        ' and puts the id back to 0.
         TextBoxIdMovimento.Text = InputBox("Insira P.F. O numero do movimento a consultar:")
+        If Not IsNumeric(TextBoxIdMovimento.Text) Then
+            TextBoxIdMovimento.Text = 0
+            Exit Sub
+        End If
         CarregaCabeçalhoMovimento(CInt(TextBoxIdMovimento.Text))
         CarregaGrelhaConformidades()
     End Sub

@@ -211,7 +211,8 @@ Public Class SqlServerStub
         Dim reply As New MemoryStream
         Try
             Using cmd = conn.CreateCommand()
-                cmd.CommandText = sql
+                ' @@IDENTITY, the last identity this connection inserted, is SQLite's last_insert_rowid().
+                cmd.CommandText = sql.Replace("@@IDENTITY", "last_insert_rowid()")
                 cmd.Parameters.AddRange(parameters)
                 Using reader = cmd.ExecuteReader()
                     Dim count = 0

@@ -45,6 +45,8 @@ Public Class DatabaseTests
         Dim nome = Controlo(Of Label)(form, "LabelNomeFornecedor")
         Assert.Empty(Responde(Sub() fornecedores.SelectedIndex = 1))
         Assert.Equal("Fornecedor Dois", nome.Text)
+        fornecedores.Text = "abc"
+        Assert.Empty(Responde(Sub() Dispara(fornecedores, "KeyDown", New KeyEventArgs(Keys.Enter))))
         fornecedores.Text = "1"
         Assert.Empty(Responde(Sub() Dispara(fornecedores, "KeyDown", New KeyEventArgs(Keys.Enter))))
         Assert.Equal("Fornecedor Um", nome.Text)
@@ -73,6 +75,7 @@ Public Class DatabaseTests
         Dim form = Abre()
         Dim linhas = Consulta("select count(*) from Tbl_MovimentosLin")
         Dim casos = {("ComboBoxFornecedores", "", "o Fornecedor"), ("ComboBoxDocumentos", "", "o Documento"), ("TextBoxNumDocumento", "0", "o Numero do Documento"),
+                     ("TextBoxNumDocumento", "", "o Numero do Documento"),
                      ("ComboBoxConformidades", "", "a Inconformidade"), ("ComboBoxResponsavel", "", "o Responsavel")}
         For Each caso In casos
             Preenche(form, 0, 0, "")
@@ -88,9 +91,13 @@ Public Class DatabaseTests
     Public Sub GravaSavesHeaderOnceAndEachLine()
         Dim form = Abre()
         Preenche(form, 1, 0, "caixa aberta")
+        Controlo(Of TextBox)(form, "TextBoxNumDocumento").Text = "FT 123"
+        ' Another user's header is saved right after this one.
+        Consulta("create trigger Outro after insert on Tbl_MovimentosCab begin insert into Tbl_MovimentosCab (StrUser) values ('Rui'); end")
         Assert.Empty(Grava(form))
+        Consulta("drop trigger Outro")
         Dim id = Movimento(form)
-        Assert.Equal({"Fornecedor Dois|Fatura|123|Ana"}, Consulta("select StrNomeFornecedor, StrDocumento, StrNumDocumento, StrUser from Tbl_MovimentosCab where IntId = " & id))
+        Assert.Equal({"Fornecedor Dois|Fatura|FT 123|Ana"}, Consulta("select StrNomeFornecedor, StrDocumento, StrNumDocumento, StrUser from Tbl_MovimentosCab where IntId = " & id))
         Assert.Equal("0", Controlo(Of Label)(form, "LabelIdConformidade").Text)
         Assert.Equal("", Controlo(Of ComboBox)(form, "ComboBoxConformidades").Text)
         Assert.Equal("", Controlo(Of TextBox)(form, "TextBoxObs").Text)
@@ -135,6 +142,9 @@ Public Class DatabaseTests
         Assert.Equal({"2", "Fornecedor Dois", "Fatura", "123", "Ana"}, {"ComboBoxFornecedores", "LabelNomeFornecedor", "ComboBoxDocumentos", "TextBoxNumDocumento", "ComboBoxResponsavel"}.Select(Function(nome) form.Controls.Find(nome, True)(0).Text))
         Assert.Equal({Consulta("select IntId from Tbl_MovimentosLin where IntIdCab = " & id)(0) & "|Atraso na entrega|atrasou dois dias|Ana"}, Grelha(form))
         Assert.StartsWith("Erro: ", Responde(carrega, "99999").Last())
+        Assert.Equal("0", Movimento(form))
+        Assert.Single(Responde(carrega, ""))
+        Assert.Equal("0", Movimento(form))
         form.Close()
     End Sub
 
