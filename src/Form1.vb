@@ -374,34 +374,6 @@ Public Class Form1
         LimpaMovimento()
     End Sub
 
-    Private Sub ConsultaUltimoId(ByRef Id As Integer)
-
-        Dim Conection As String = "Data Source=" + TextBoxServerSql.Text + ";Initial Catalog=" + TextBoxBaseDados.Text + ";Integrated Security=true; user=" + TextBoxUserSql.Text + "; password=" + TextBoxPassSql.Text + ""
-        Dim N_Select As SqlClient.SqlCommand
-        Dim NServer_Connection As SqlClient.SqlConnection
-        Dim NData_Reader As SqlClient.SqlDataReader
-        Dim e As System.Exception
-
-        Try
-
-            NServer_Connection = New SqlClient.SqlConnection(Conection)
-            NServer_Connection.Open()
-            ' The first row read is the highest IntId. When the table is empty or the query fails,
-            ' Id keeps the value it came in with.
-            N_Select = New SqlClient.SqlCommand("select IntId from Tbl_MovimentosCab order by IntId DESC", NServer_Connection)
-            NData_Reader = N_Select.ExecuteReader()
-
-            NData_Reader.Read()
-            Id = NData_Reader("IntId")
-
-            NData_Reader.Close()
-            NServer_Connection.Close()
-        Catch e
-            MsgBox("Erro: " & e.Message & vbLf & "Fonte:" & e.Source & vbLf & "Detalhe:" & e.StackTrace)
-        Finally
-            If NServer_Connection IsNot Nothing Then NServer_Connection.Close()
-        End Try
-    End Sub
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 
         Dim Conection As String = "Data Source=" + TextBoxServerSql.Text + ";Initial Catalog=" + TextBoxBaseDados.Text + ";Integrated Security=true; user=" + TextBoxUserSql.Text + "; password=" + TextBoxPassSql.Text + ""
